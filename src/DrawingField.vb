@@ -462,6 +462,12 @@ Public Class DrawingField
         Next
         If SoshiCount > 0 Then SoshiCount -= 1
     End Sub
+    '導線の開始点(p)に印を付けるか(b=True)、外します(b=False)。Drawが描きます。
+    Public Sub MarkStartPoint(ByVal p As Point, ByVal b As Boolean)
+        mstp = b
+        ' STP.GIF is 8 × 8, so it is centred on the dot's pixel centre, p * 10 + 5.
+        stp = New Point(p.X * 10 + 1, p.Y * 10 + 1)
+    End Sub
     '漢字=英に自動的に入れ替わります。
     Public Function GetSoshiImage(ByVal simsoshi As Byte, Optional ByVal drawvalue As Boolean = False, Optional ByVal value As Boolean = False, Optional ByVal GuiNumber As Boolean = False)
         ' There are three tables. GuiNumber takes GUI codes and ignores the other flags. Otherwise
@@ -471,31 +477,31 @@ Public Class DrawingField
         If GuiNumber Then
             Select Case simsoshi
                 Case SAND
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\AND.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/AND.GIF")
                 Case SOR
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OR.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OR.GIF")
                 Case SNAN
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NAND.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NAND.GIF")
                 Case SNOR
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOR.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOR.GIF")
                 Case SNOT
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOT.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOT.GIF")
                 Case SJKN
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFne.GIF")
                 Case SDFN
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFne.GIF")
                 Case STFN
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFne.GIF")
                 Case SJKP
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFF.GIF")
                 Case SDFP
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFF.GIF")
                 Case STFP
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFF.GIF")
                 Case SIN
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\IN.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/IN.GIF")
                 Case SOUT
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OUT.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OUT.GIF")
                 Case Else
                     Return Nothing
             End Select
@@ -503,31 +509,31 @@ Public Class DrawingField
         If Not drawvalue Then
             Select Case simsoshi
                 Case 0
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\AND.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/AND.GIF")
                 Case 1
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OR.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OR.GIF")
                 Case 2
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NAND.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NAND.GIF")
                 Case 3
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOR.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOR.GIF")
                 Case 4
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOT.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOT.GIF")
                 Case 5
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFne.GIF")
                 Case 6
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFne.GIF")
                 Case 7
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFne.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFne.GIF")
                 Case 8
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFF.GIF")
                 Case 9
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFF.GIF")
                 Case 10
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFF.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFF.GIF")
                 Case 253
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\IN.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/IN.GIF")
                 Case 254
-                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OUT.GIF")
+                    Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OUT.GIF")
                 Case Else
                     Return Nothing
             End Select
@@ -535,82 +541,82 @@ Public Class DrawingField
             Select Case simsoshi
                 Case 0
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\ANDH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/ANDH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\ANDL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/ANDL.GIF")
                     End If
                 Case 1
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\ORH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/ORH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\ORL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/ORL.GIF")
                     End If
                 Case 2
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NANDH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NANDH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NANDL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NANDL.GIF")
                     End If
                 Case 3
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NORH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NORH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NORL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NORL.GIF")
                     End If
                 Case 4
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOTH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOTH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\NOTL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/NOTL.GIF")
                     End If
                     '順番逆にしないとおかしな挙動となる
                 Case 5
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFneH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFneH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFneL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFneL.GIF")
                     End If
                 Case 6
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFneH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFneH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFneL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFneL.GIF")
                     End If
                 Case 7
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFneH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFneH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFneL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFneL.GIF")
                     End If
                 Case 8
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\JKFFL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/JKFFL.GIF")
                     End If
                 Case 9
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\DFFL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/DFFL.GIF")
                     End If
                 Case 10
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\TFFL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/TFFL.GIF")
                     End If
                 Case 253
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\INH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/INH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\INL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/INL.GIF")
                     End If
                 Case 254
                     If value Then
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OUTH.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OUTH.GIF")
                     Else
-                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\OUTL.GIF")
+                        Return Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/OUTL.GIF")
                     End If
                 Case Else
                     Return Nothing
@@ -891,7 +897,7 @@ Public Class DrawingField
                 End If
             Next
             If mstp Then
-                gr.DrawImage(Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\Image\STP.GIF"), stp)
+                gr.DrawImage(Image.FromFile(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "/Image/STP.GIF"), stp)
             End If
         Else
             For i As Short = 0 To SoshiCount - 1
@@ -1065,21 +1071,22 @@ Public Class DrawingField
         ' Row 0 collects IN elements and row 1 collects OUT elements, each in element order and
         ' only when PutOnSimField returned more than 0. The 512 columns match the capacity of
         ' Soshis.
-        SetToField = New DrawingSoshi(1, 511) {}
+        Dim io As DrawingSoshi(,) = New DrawingSoshi(1, 511) {}
         Dim nextinoutnum1 As Short = 0, nextinoutnum2 As Short = 0
         For i As Short = 0 To SoshiCount - 1
             Dim Res As UShort = Soshis(i).PutOnSimField(sf)
             If Res > 0 Then
                 Select Case Soshis(i).soshi
                     Case 253
-                        SetToField(0, nextinoutnum1) = Soshis(i)
+                        io(0, nextinoutnum1) = Soshis(i)
                         nextinoutnum1 += 1
                     Case 254
-                        SetToField(1, nextinoutnum2) = Soshis(i)
+                        io(1, nextinoutnum2) = Soshis(i)
                         nextinoutnum2 += 1
                 End Select
             End If
         Next
+        Return io
     End Function
 
 End Class

@@ -17,7 +17,7 @@ Public Class EditorForm
             '画像を定める
             Select Case bMode
                 Case DSTR
-                    pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF")
+                    pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF")
                 Case COPY1
                     ' Text is drawn on the control surface, not stored in Image, so the next
                     ' repaint of pSoshiLabel erases it. Refresh runs first so that the cleared
@@ -119,20 +119,21 @@ Public Class EditorForm
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         bModeButton = Button6
         ButtonColor = Button6.BackColor
+        img = New Bitmap(1280, 1280)
         PictureBox.DrawToBitmap(img, PictureBox.ClientRectangle)
         df = New DrawingField(img, PictureBox)
 
         g = PictureBox.CreateGraphics
         Mode = DSTR
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF")
         bModeButton.BackColor = Color.DarkGray
 
         ' Called directly so the scroll bars match the starting panel size before any resize
         ' happens.
         Panel1_SizeChanged(Nothing, Nothing)
         '静的図画像読み込み
-        gpen = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF")
-        img = DirectCast(Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF"), Bitmap)
+        gpen = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF")
+        img = DirectCast(Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF"), Bitmap)
         ' gpen2 is the pen rotated 180 degrees, which DrawPen uses when di is False, as in remove
         ' mode.
         img.RotateFlip(RotateFlipType.Rotate180FlipNone)
@@ -672,7 +673,7 @@ Public Class EditorForm
     Private Sub 導線配置ボタンをクリック(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         '現在モードを DSTR へ破棄遷移し、前回モードボタンを離す
         Mode = DSTR
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF")
         bModeButton.BackColor = ButtonColor
 
         ' The previous button is released before bModeButton is replaced, and every mode button
@@ -690,7 +691,7 @@ Public Class EditorForm
     Private Sub 交点分岐ボタンをクリック(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = DKB
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\PEN.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/PEN.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -707,7 +708,7 @@ Public Class EditorForm
     Private Sub 入力配置ボタンをクリック(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SIN
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\IN.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/IN.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -723,7 +724,7 @@ Public Class EditorForm
     Private Sub 出力配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SOUT
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\OUT.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/OUT.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -739,7 +740,7 @@ Public Class EditorForm
     Private Sub アンド配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SAND
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\AND.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/AND.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -755,7 +756,7 @@ Public Class EditorForm
     Private Sub ナンド配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SNAN
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\NAND.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/NAND.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -771,7 +772,7 @@ Public Class EditorForm
     Private Sub オア配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SOR
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\OR.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/OR.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -787,7 +788,7 @@ Public Class EditorForm
     Private Sub ノア配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SNOR
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\NOR.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/NOR.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -803,7 +804,7 @@ Public Class EditorForm
     Private Sub ノット配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SNOT
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\NOT.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/NOT.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -819,7 +820,7 @@ Public Class EditorForm
     Private Sub JKFFPE配置ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SJKP
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\JKFF.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/JKFF.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -835,7 +836,7 @@ Public Class EditorForm
     Private Sub JKFFNEボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SJKN
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\JKFFne.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/JKFFne.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -852,7 +853,7 @@ Public Class EditorForm
     Private Sub DFFPEボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SDFP
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\DFF.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/DFF.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -869,7 +870,7 @@ Public Class EditorForm
     Private Sub DFFNEボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = SDFN
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\DFFne.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/DFFne.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -885,7 +886,7 @@ Public Class EditorForm
     Private Sub TFFPEボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = STFP
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\TFF.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/TFF.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -902,7 +903,7 @@ Public Class EditorForm
     Private Sub TFFNEボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = STFN
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\TFFne.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/TFFne.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender
@@ -919,7 +920,7 @@ Public Class EditorForm
     Private Sub 消去ボタン(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click
         '現在モードを破棄遷移し、前回モードボタンを離す
         Mode = REMV
-        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "\Image\KESHI.GIF")
+        pSoshiLabel.Image = Image.FromFile(IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location) + "/Image/KESHI.GIF")
         bModeButton.BackColor = ButtonColor
 
         bModeButton = sender

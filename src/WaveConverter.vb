@@ -5,8 +5,8 @@ Friend Class WaveConverter
     Private OutputData As Byte
     Private OutNum As Byte = 10
     Private InputData As Byte
-    Private OutputWavePath As String = My.Application.Info.DirectoryPath + "\Wave\out.wav"
-    Private InputWavePath As String = My.Application.Info.DirectoryPath + "\Wave\in.wav"
+    Private OutputWavePath As String = My.Application.Info.DirectoryPath + "/Wave/out.wav"
+    Private InputWavePath As String = My.Application.Info.DirectoryPath + "/Wave/in.wav"
     Private audio As Audio
     Private T As Integer = 4 'タブ数
     '音一桁あたり含まれるバイト数　幅含める
@@ -51,7 +51,7 @@ Friend Class WaveConverter
         Return InputData
     End Function
     Public Function MakeLongOutputWave() As Object
-        OutputWavePath = My.Application.Info.DirectoryPath + "\Wave\out.wav"
+        OutputWavePath = My.Application.Info.DirectoryPath + "/Wave/out.wav"
         Dim bw As BinaryWriter
 
         ' (320 + 5) * 8000 * 2 = 5,200,000 sample bytes, plus the same 44-byte header as
@@ -163,7 +163,7 @@ Friend Class WaveConverter
     End Function
 
     Public Sub MakeOutputWave()
-        OutputWavePath = My.Application.Info.DirectoryPath + "\Wave\out.wav"
+        OutputWavePath = My.Application.Info.DirectoryPath + "/Wave/out.wav"
         Dim bw As BinaryWriter
 
         Dim v As Single = OutputData
@@ -327,7 +327,7 @@ Friend Class WaveConverter
     ''' disk.
     ''' </summary>
     Public Function ConvertWaveFile(ByRef dl() As Byte) As Byte()
-        OutputWavePath = My.Application.Info.DirectoryPath + "\Wave\out.wav"
+        OutputWavePath = My.Application.Info.DirectoryPath + "/Wave/out.wav"
         Dim buf2(dl.Length + 43) As Byte
 
         '各種バイトを、全てiより前とする
@@ -399,7 +399,7 @@ Friend Class WaveConverter
     ''' Same image as ConvertWaveFile, but written to out.wav and returning that path.
     ''' </summary>
     Public Function ConvertWaveFile2(ByRef dl() As Byte) As String
-        OutputWavePath = My.Application.Info.DirectoryPath + "\Wave\out.wav"
+        OutputWavePath = My.Application.Info.DirectoryPath + "/Wave/out.wav"
 
         Dim buf2(dl.Length + 43) As Byte
 
