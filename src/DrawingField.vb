@@ -103,10 +103,10 @@ Public Class DrawingField
                 End If
             Next
         Next
-        Dim n As Short = 0
-        Do While Soshis(n) IsNot Nothing
-            KillSoshi(n)
-            n += 1
+        ' KillSoshi moves every later element down one slot, so the first slot is cleared until
+        ' none is left.
+        Do While SoshiCount > 0
+            KillSoshi(0)
         Loop
     End Sub
     '選択描画領域を指定する位置の配列として取得します。
@@ -343,7 +343,8 @@ Public Class DrawingField
                 LoadFromText.DSs(Ii).X = CInt(LineInput(FN))
                 LoadFromText.DSs(Ii).Y = CInt(LineInput(FN))
                 LoadFromText.DSs(Ii).guisoshi = CInt(LineInput(FN))
-                LoadFromText.DSs(Ii).Text = LineInput(FN)
+                ' Input takes the text back out of the quotes that WriteLine put around it.
+                Input(FN, LoadFromText.DSs(Ii).Text)
             Next
         End If
         FileClose(FN)

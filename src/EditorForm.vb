@@ -1211,8 +1211,8 @@ Public Class EditorForm
         'PrintDialog1のドキュメントとしてPrintDocument1を設定
         PrintDialog1.Document = PrintDocument1
 
-        'ダイアログを表示する
-        PrintDialog1.ShowDialog()
+        'ダイアログを表示し、OKなら印刷する
+        If PrintDialog1.ShowDialog() = DialogResult.OK Then PrintDocument1.Print()
 
     End Sub
 
