@@ -78,7 +78,7 @@ Public Class TimeChart2
         Else
             graphs(n).SetValue(starts(n).Text, ends(n).Text, modes(n, 0).Checked)
         End If
-        pboxes(n).Image = graphs(n).Draw(pboxes(n).Width, pboxes(n).Height)
+        DrawGraphs()
     End Sub
 
     '256ステップをシミュレートし、出力のグラフに書き込みます。
