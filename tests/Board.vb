@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Drives EditorForm as a user does: its buttons and menus, and clicks on dots of the board.
 ''' </summary>
