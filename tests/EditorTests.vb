@@ -197,11 +197,26 @@ Public Class EditorTests
         Wire(ef, 18, 25, 18, 20)
         Dim said As String = Nothing
         WhenOpen("MessageBoxForm", Sub(f)
-                                       said = f.Controls.Cast(Of Control).Select(Function(c) c.Text).FirstOrDefault(Function(t) t.Contains("安定")) & f.Text
+                                       said = f.Text
                                        f.DialogResult = DialogResult.OK
                                    End Sub)
         ef.オプションOToolStripMenuItem.PerformClick()
         ef.画面ToolStripMenuItem.PerformClick()
-        Assert.NotNull(said)
+        Assert.Equal("エラー", said)
+    End Sub
+
+    <Fact> Sub OpenRefusesAFileThatHoldsNoBoard()
+        Dim ef As EditorForm = AndBoard()
+        Dim path As String = IO.Path.GetTempFileName()
+        ef.df.SaveToBinary(New Collections.ArrayList From {"not a board"}, path, Nothing)
+        Dim told As Boolean = False
+        WhenOpen("MessageBoxForm", Sub(f)
+                                       told = True
+                                       f.DialogResult = DialogResult.OK
+                                   End Sub)
+        ef.df.Replase(0, 0, 127, 127)
+        ef.df.LoadData(path, 0, 0)
+        Assert.True(told)
+        Assert.Null(ef.df.GetSaveData(0, 0, 127, 127).DSs)
     End Sub
 End Class
