@@ -4,7 +4,7 @@ Public Class EditorForm
     'シミュレーションすべき素子が格納されているFieldクラスを受け取ります。
     Public SimulationField As Field
 
-    Public ea As EventAllow
+    Public ea As New EventAllow
     '開始点
     Private StartPoint As Point
     Private bMode As Byte
@@ -1101,9 +1101,8 @@ Public Class EditorForm
 
         'シミュレータを仮想回路に設定
         SimulationField = New Field(ea)
-        ' ea is the one made in 出力OToolStripMenuItem_Click, the handler of the parent シミュレーション
-        ' item, and a new Field is built on it each time this runs. Enable is called only after
-        ' the field holds the circuit and its values are reset.
+        ' A new Field is built on ea each time this runs. Enable is called only after the field
+        ' holds the circuit and its values are reset.
         df.SetToField(SimulationField)
 
         '素子内の状態の初期化
@@ -1148,8 +1147,6 @@ Public Class EditorForm
         ' Same WAIT guard as Save, and Mode always ends at DSTR.
         Mode = WAIT
 
-        df.Replase(0, 0, 127, 127)
-
         '[ファイルを開く]ダイアログボックスを表示
         Dim ofd As New OpenFileDialog()
 
@@ -1165,6 +1162,7 @@ Public Class EditorForm
 
         'ダイアログを表示
         If ofd.ShowDialog() = DialogResult.OK Then
+            df.Replase(0, 0, 127, 127)
             df.LoadData(ofd.FileName, 0, 0)
             df.Draw(Nothing)
             PictureBox.Image = df.DImage
@@ -1196,11 +1194,11 @@ Public Class EditorForm
             'パスに書き込み
             df.SaveToBinary(s, sfd.FileName, Nothing)
 
+            path = sfd.FileName
+
+            Text = "Editor2 - " & path
+
         End If
-
-        path = sfd.FileName
-
-        Text = "Editor2 - " & path
 
         Mode = DSTR
     End Sub

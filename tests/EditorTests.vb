@@ -145,6 +145,29 @@ Public Class EditorTests
         Assert.Equal(Color.Black.ToArgb(), page.GetPixel(280, 125).ToArgb())
     End Sub
 
+    <Fact> Sub OpenCancelledKeepsTheBoard()
+        Dim ef As EditorForm = AndBoard()
+        WhenOpen("DialogForm", Sub(f) f.CancelButton.PerformClick())
+        ef.開くOToolStripMenuItem.PerformClick()
+        Assert.Equal(4, Elements(ef.df).Length)
+    End Sub
+
+    <Fact> Sub SaveAsCancelledKeepsTheFileSavedTo()
+        Dim ef As EditorForm = AndBoard()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".rsv")
+        WhenOpen("DialogForm", Sub(f)
+                                   f.Controls.OfType(Of ComboBox)().Single(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                                   f.AcceptButton.PerformClick()
+                               End Sub)
+        ef.名前を付けて保存AToolStripMenuItem.PerformClick()
+        WhenOpen("DialogForm", Sub(f) f.CancelButton.PerformClick())
+        ef.名前を付けて保存AToolStripMenuItem.PerformClick()
+        Assert.Equal("Editor2 - " & path, ef.Text)
+        IO.File.Delete(path)
+        ef.上書き保存SToolStripMenuItem.PerformClick()
+        Assert.True(IO.File.Exists(path))
+    End Sub
+
     <Fact> Sub ExitEndsTheProgram()
         Dim ef As EditorForm = Editor()
         ef.終了XToolStripMenuItem.PerformClick()
@@ -173,9 +196,9 @@ Public Class EditorTests
         Assert.True(ef.df.Dots(5, 10).isUnderSoshi)
     End Sub
 
+    ' 画面出力 on a fresh editor, its parent シミュレーション opened by hovering, not by a click.
     <Fact> Sub ScreenSimulationFollowsClicksOnInputs()
         Dim ef As EditorForm = AndBoard()
-        ef.オプションOToolStripMenuItem.PerformClick()
         ef.画面ToolStripMenuItem.PerformClick()
         Dim out As DrawingSoshi = Elements(ef.df)(3)
         Click(ef, 5, 10)
