@@ -122,6 +122,7 @@ Public Class EditorForm
         img = New Bitmap(1280, 1280)
         PictureBox.DrawToBitmap(img, PictureBox.ClientRectangle)
         df = New DrawingField(img, PictureBox)
+        PictureBox.Image = df.DImage
 
         g = PictureBox.CreateGraphics
         Mode = DSTR
@@ -1206,6 +1207,9 @@ Public Class EditorForm
     '印刷
     Private Sub 印刷PToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 印刷PToolStripMenuItem.Click
 
+        ' Under Mono, the print dialog's OK and the print preview each leave their own controller on
+        ' the document (.NET's do not), so the print starts again from the standard one.
+        PrintDocument1.PrintController = New Printing.StandardPrintController()
         'PrintDialog1のドキュメントとしてPrintDocument1を設定
         PrintDialog1.Document = PrintDocument1
 
@@ -1224,6 +1228,9 @@ Public Class EditorForm
 
     Private Sub 印刷プレビューVToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 印刷プレビューVToolStripMenuItem.Click
 
+        ' Under Mono, the preview keeps a controller that the print dialog left on the document (see
+        ' 印刷), and prints to the printer through it; the standard one is replaced by the preview.
+        PrintDocument1.PrintController = New Printing.StandardPrintController()
         PrintPreviewDialog1.Document = PrintDocument1
 
         PrintPreviewDialog1.ShowDialog()

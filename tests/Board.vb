@@ -51,8 +51,9 @@ Module Board
 
     ''' <summary>
     ''' Once a form whose type is named typeName opens (a modal dialog, say), hands it to answer.
+    ''' Stopping the timer that it gives back stops the wait.
     ''' </summary>
-    Sub WhenOpen(ByVal typeName As String, ByVal answer As Action(Of Form))
+    Function WhenOpen(ByVal typeName As String, ByVal answer As Action(Of Form)) As Timer
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
                                 Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.GetType().Name = typeName)
@@ -62,7 +63,8 @@ Module Board
                                 End If
                             End Sub
         tm.Start()
-    End Sub
+        Return tm
+    End Function
 
     Function Pixel(ByVal ef As EditorForm, ByVal px As Integer, ByVal py As Integer) As Integer
         Return DirectCast(ef.df.DImage, Bitmap).GetPixel(px, py).ToArgb()

@@ -168,6 +168,47 @@ Public Class EditorTests
         Assert.True(IO.File.Exists(path))
     End Sub
 
+    ''' <summary>
+    ''' Whether each page that PrintDocument1 draws from now on goes to a preview.
+    ''' </summary>
+    Private Shared Function PagesToPreview(ByVal ef As EditorForm) As List(Of Boolean)
+        Dim seen As New List(Of Boolean)
+        AddHandler ef.PrintDocument1.PrintPage, Sub() seen.Add(ef.PrintDocument1.PrintController.IsPreview)
+        Return seen
+    End Function
+
+    Private Shared Sub PrintOk(ByVal ef As EditorForm)
+        WhenOpen("DialogForm", Sub(f) f.AcceptButton.PerformClick())
+        ef.印刷PToolStripMenuItem.PerformClick()
+    End Sub
+
+    Private Shared Sub PreviewAndClose(ByVal ef As EditorForm)
+        ' Mono's preview tells of its own errors in a message box, which is answered too.
+        Dim errorBox As Timer = WhenOpen("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.OK)
+        WhenOpen("PrintPreviewDialog", Sub(f)
+                                           f.Controls.OfType(Of PrintPreviewControl)().Single().Refresh()
+                                           f.Close()
+                                       End Sub)
+        ef.印刷プレビューVToolStripMenuItem.PerformClick()
+        errorBox.Stop()
+    End Sub
+
+    <Fact> Sub PrintRightAfterStartPrintsTheEmptyBoard()
+        Dim ef As EditorForm = Editor()
+        Dim previews As List(Of Boolean) = PagesToPreview(ef)
+        PrintOk(ef)
+        Assert.Equal({False}, previews)
+    End Sub
+
+    <Fact> Sub PreviewAndPrintEachReachTheirOwnController()
+        Dim ef As EditorForm = AndBoard()
+        Dim previews As List(Of Boolean) = PagesToPreview(ef)
+        PreviewAndClose(ef)
+        PrintOk(ef)
+        PreviewAndClose(ef)
+        Assert.Equal({True, False, True}, previews)
+    End Sub
+
     <Fact> Sub ExitEndsTheProgram()
         Dim ef As EditorForm = Editor()
         ef.終了XToolStripMenuItem.PerformClick()
