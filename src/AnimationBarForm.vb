@@ -46,6 +46,8 @@ Public Class AnimationBarForm
             ef.Refresh()
 
             ea.Disable()
+            ' Each step reaches the screen, and a click on 一時停止 stops the play here.
+            Application.DoEvents()
 
         End While
     End Sub
@@ -87,8 +89,8 @@ Public Class AnimationBarForm
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         play = Not play
         If play Then
-            StartPlaying()
             Button1.Text = "一時停止"
+            StartPlaying()
         Else
             Button1.Text = "再生"
         End If

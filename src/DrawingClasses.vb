@@ -449,7 +449,7 @@ Public Class DrawingGraph
 
         Dim y As Single
         Dim wi As Single
-        wi = width / 255
+        wi = width / 256
         For i = 0 To 255
             If value(i) Then y = he Else y = hi
             Dim x As Single = i * wi

@@ -72,12 +72,12 @@ Module Board
 End Module
 
 ''' <summary>
-''' Closes every form a test left open.
+''' Closes every form a test left open, the newest first.
 ''' </summary>
 Public MustInherit Class FormTest
     Implements IDisposable
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse().ToList()
             f.Dispose()
         Next
     End Sub

@@ -35,6 +35,13 @@ Public Class ChartTests
         Assert.Equal(Enumerable.Range(50, 50), Steps(t.graphs(2)))
     End Sub
 
+    <Fact> Sub TheLastStepIsDrawnInsideTheChart()
+        Dim t As TimeChart2 = Chart(AndBoard())
+        Edit(t, 0, 255, 255, "H")
+        Dim drawn As Bitmap = t.Panel1.Controls(0).Controls.OfType(Of NumberedPBox)().Single().Image
+        Assert.Equal(Color.Black.ToArgb(), drawn.GetPixel(drawn.Width - 1, drawn.Height * 0.2).ToArgb())
+    End Sub
+
     <Fact> Sub RowEditsSetARangeAndInvertPartOfIt()
         Dim t As TimeChart2 = Chart(AndBoard())
         Edit(t, 0, 10, 20, "H")
@@ -56,6 +63,17 @@ Public Class ChartTests
         Dim bar As AnimationBarForm = Application.OpenForms.OfType(Of AnimationBarForm)().Single()
         bar.Button3.PerformClick()
         Assert.True(t.Visible)
+    End Sub
+
+    <Fact> Sub PauseStopsAPlayAtTheStepReached()
+        Dim t As TimeChart2 = Chart(AndBoard())
+        t.Button2.PerformClick()
+        Dim bar As AnimationBarForm = Application.OpenForms.OfType(Of AnimationBarForm)().Single()
+        Assert.Equal("再生", bar.Button1.Text)
+        bar.BeginInvoke(Sub() bar.Button1.PerformClick())      'the click on 一時停止, taken during the play
+        bar.Button1.PerformClick()
+        Assert.Equal("再生", bar.Button1.Text)
+        Assert.InRange(CInt(GetType(AnimationBarForm).GetField("pos", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(bar)), 1, 255)
     End Sub
 
     <Fact> Sub PortOutputWritesTheWaveAndTheMarkerFollowsIt()
