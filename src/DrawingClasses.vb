@@ -100,6 +100,8 @@ Public Class DrawingDot
         Else
             Dim notConnected As Boolean = False
             For i As Byte = 0 To CNDCount - 1
+                ' Each wire looks for its own opposite partner.
+                notConnected = False
                 Dim x1 As SByte = ConnectingNextDots(i).X
                 Dim y1 As SByte = ConnectingNextDots(i).Y
                 x1 -= Me.X
@@ -126,6 +128,8 @@ Public Class DrawingDot
         If CNDCount = 8 Then Return False
         If isConnectedTo(x, y) Then Return False
         If isUnderSoshi Then Return False
+        ' Off the grid GetNextDot gives this dot itself, and there is no neighbour to link to.
+        If GetNextDot(x, y) Is Me Then Return False
 
         ' The neighbour is asked first, so either both dots record the link or neither does.
         If GetNextDot(x, y).ConnectFrom(-x, -y) Then

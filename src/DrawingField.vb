@@ -767,6 +767,8 @@ Public Class DrawingField
     Public Function CanOccupy(ByVal p As Point, ByVal guisoshi As Byte) As Boolean
         ' A kind not listed here falls through and counts as free. AddSoshi still refuses guisoshi
         ' 0 after this test.
+        ' An anchor keeps below 120, as LoadData and Paste ask, so the footprint stays on the grid.
+        If p.X >= 120 Or p.Y >= 120 Then Return False
         Select Case guisoshi
             Case SAND, SOR, SNAN, SNOR
                 Dim x1 As Byte, y1 As Byte
@@ -783,7 +785,7 @@ Public Class DrawingField
                     Dim y2 As Byte
                     y2 = p.Y - 1
                     For i As Byte = y2 To p.Y + 1
-                        If Dots(p.X + 3, i).isOccupied() Then
+                        If Dots(p.X + 4, i).isOccupied() Then
                             Return False
                         End If
                     Next
@@ -817,13 +819,13 @@ Public Class DrawingField
                 Dim x1 As Byte, y1 As Byte
                 If p.X > 0 Then
                     If p.Y < 2 Then y1 = 0 Else y1 = p.Y - 2
-                    For i2 As Byte = y1 To y1 + 2
+                    For i2 As Byte = y1 To p.Y + 2
                         If Dots(p.X - 1, i2).isOccupied() Then
                             Return False
                         End If
                     Next
                 End If
-                If y1 < 1 Then y1 = 0 Else y1 = p.Y - 1
+                If p.Y < 1 Then y1 = 0 Else y1 = p.Y - 1
                 For i As Byte = p.X To p.X + 1
                     For i2 As Byte = y1 To p.Y + 1
                         If Dots(i, i2).isOccupied() Then

@@ -44,6 +44,13 @@ Public Class EditorTests
         ' A T-junction has no wire opposite its branch, so it cannot be a crossing.
         Wire(ef, 25, 10, 25, 15)
         Assert.False(d(25, 10).SetKouten())
+        ' Left and right pair up, but down and down-right do not.
+        For Each far As Point In {New Point(55, 60), New Point(65, 60), New Point(60, 65), New Point(65, 65)}
+            Wire(ef, 60, 60, far.X, far.Y)
+        Next
+        ef.Button7.PerformClick()
+        Click(ef, 60, 60)
+        Assert.False(d(60, 60).isKouten)
     End Sub
 
     <Fact> Sub ElementsArePlacedDrawnAndNamed()
@@ -63,6 +70,10 @@ Public Class EditorTests
         ' An element does not go where another stands.
         ef.Button1.PerformClick()
         Click(ef, 41, 11)
+        Click(ef, 33, 10)       'its column X + 4 on the AND at (40, 10)
+        ef.Button3.PerformClick()
+        Click(ef, 45, 7)        'its left column's lowest row on that AND's column X + 4
+        Click(ef, 125, 125)     'its footprint off the grid
         Assert.Equal(14, Elements(ef.df).Length)
     End Sub
 
@@ -235,6 +246,14 @@ Public Class EditorTests
         Assert.False(ef.df.Dots(20, 12).isUnderSoshi)
         Assert.Equal(0, ef.df.Dots(28, 12).CNDCount)
         Assert.True(ef.df.Dots(5, 10).isUnderSoshi)
+        ' A piece of a wire pasted on the top row: the link up has no dot to go to.
+        Wire(ef, 60, 100, 60, 110)
+        ef.コピーCToolStripMenuItem.PerformClick()
+        Click(ef, 60, 105)
+        Click(ef, 60, 105)
+        Click(ef, 70, 0)
+        Assert.Equal(1, ef.df.Dots(70, 0).CNDCount)
+        Assert.True(ef.df.Dots(70, 1).isConnectedTo(0, -1))
     End Sub
 
     ' 画面出力 on a fresh editor, its parent シミュレーション opened by hovering, not by a click.
