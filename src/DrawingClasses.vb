@@ -278,13 +278,13 @@ Public Class DrawingSoshi
             dt += 1
         ElseIf need = 2 Then
             Tanshi(16) = dt
-            df.Dots(X + 4, Y - 1).SetDnum(dt, Nothing)
+            If Y > 0 Then
+                df.Dots(X + 4, Y - 1).SetDnum(dt, Nothing)
+            End If
             dt += 1
             Tanshi(17) = dt
-            If Y > 0 Then
-                df.Dots(X + 4, Y + 1).SetDnum(dt, Nothing)
-                dt += 1
-            End If
+            df.Dots(X + 4, Y + 1).SetDnum(dt, Nothing)
+            dt += 1
         ElseIf soshi = 4 Then
             Tanshi(16) = dt
             df.Dots(X + 4, Y).SetDnum(dt, Nothing)
@@ -308,7 +308,7 @@ Public Class DrawingSoshi
                     End If
                     s.Connect(df.Dots(X + 5, Y).Dnum, 16)
                 Case 4
-                    If X > 2 Then s.Connect(df.Dots(X - 2, Y).Dnum, 0)
+                    If X > 1 Then s.Connect(df.Dots(X - 2, Y).Dnum, 0)
                     s.Connect(df.Dots(X + 4, Y).Dnum, 16)
                 Case 5, 8
                     If X > 3 Then

@@ -12,8 +12,8 @@ Public Class Field
     Public field(7) As Field        '自フィールド下部に連なる下位フィールド
     Private myfield As Field        '自身の親フィールド
     Private master As Boolean = False   '最上位であるならTrue
-    Dim outnum As Byte = 0     '下位とのI/Oの数
-    Dim innum As Byte = 0      '下位とのI/Oの数
+    Dim outnum As UShort = 0     '下位とのI/Oの数
+    Dim innum As UShort = 0      '下位とのI/Oの数
     ''' <summary>
     ''' Rows 0-510 hold inputs and rows 512-1022 outputs; column 0 is this field's contact, column 1
     ''' the parent's.

@@ -23,6 +23,9 @@ Public Class Setten
 
     Function SetValue(ByVal Value As Boolean) As Boolean
         '値の割り当て
+        ' The 0 V constant, made with New(True), is never written, so an element output left on
+        ' it cannot turn the unconnected inputs that read it True.
+        If Not c Then Exit Function
         If Me.current = 0 Or Not (Me.table(Me.current) = Value) Then
             If Value Then
                 Me.current = 1
@@ -32,8 +35,7 @@ Public Class Setten
             'イベントを発火する
             Try
                 ' State is updated before raising, so handlers read the new value. A handler's
-                ' exception ends the remaining handlers and is discarded; the constant contact,
-                ' whose check is Nothing, also lands here because And evaluates both operands.
+                ' exception ends the remaining handlers and is discarded.
                 If c And check.read Then
                     RaiseEvent ValueChanged(Me)
                 End If

@@ -259,7 +259,13 @@ Public Class EditorTests
     ' 画面出力 on a fresh editor, its parent シミュレーション opened by hovering, not by a click.
     <Fact> Sub ScreenSimulationFollowsClicksOnInputs()
         Dim ef As EditorForm = AndBoard()
+        ef.Button10.PerformClick()
+        Click(ef, 60, 0)        'a D flip-flop on the top row, its /Q wired to Output-1
+        ef.Button16.PerformClick()
+        Click(ef, 74, 1)
+        Wire(ef, 64, 1, 70, 1)
         ef.画面ToolStripMenuItem.PerformClick()
+        Assert.True(ef.SimulationField.connection(Elements(ef.df)(5).Tanshi(16)).GetValue)
         Dim out As DrawingSoshi = Elements(ef.df)(3)
         Click(ef, 5, 10)
         Assert.False(ef.SimulationField.connection(out.Tanshi(16)).GetValue)

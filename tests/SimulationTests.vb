@@ -24,6 +24,21 @@ Public Class SimulationTests
         Next
     End Sub
 
+    <Fact> Sub AnOutputLeftUnconnectedLeavesTheZeroVoltContactAlone()
+        Dim ea As New EventAllow
+        Dim f As New Field(ea)
+        Dim dff As Soshi = f.AddSoshi(9, 1, &H401)     '/Q left on the constant contact
+        dff.Connect(1, 18)
+        dff.Connect(3, 0)
+        dff.Connect(4, 16)
+        Dim gate As Soshi = f.AddSoshi(1, 1, &H401)    'an OR whose input 1 is left unconnected
+        gate.Connect(6, 0)
+        gate.Connect(7, 16)
+        f.ResetValue(False)
+        ea.Enable(f)
+        Assert.False(f.connection(7).GetValue)
+    End Sub
+
     ''' <summary>
     ''' Contact 1 is J, D or T, 2 is K, 3 the clock, 4 is Q and 5 is /Q.
     ''' </summary>
