@@ -63,23 +63,28 @@ Friend Class WaveConverter
         If audio IsNot Nothing Then
             audio.Dispose()
         End If
+        ' The samples start at the head of buf2, whatever an earlier build left in i.
+        i = 0
         For cnt As Integer = 0 To SampleR * 2 - 1
-            Dim v As Single = OutputData
-            For j = 0 To 7
-                If v Mod 2 > 0.5 Then
-                    For k As Integer = 0 To (T / 2 - 1)
-                        push(buf2, max)
-                    Next
-                    For k As Integer = T / 2 To T - 1
-                        push(buf2, min)
-                    Next
-                Else
-                    For k As Integer = 0 To T - 1
-                        push(buf2, mid)
+            ' Each repetition holds the byte OutNum times, len samples, as MakeOutputWave does.
+            For n As Integer = 1 To OutNum
+                Dim v As Single = OutputData
+                For j = 0 To 7
+                    If v Mod 2 > 0.5 Then
+                        For k As Integer = 0 To (T / 2 - 1)
+                            push(buf2, max)
+                        Next
+                        For k As Integer = T / 2 To T - 1
+                            push(buf2, min)
+                        Next
+                    Else
+                        For k As Integer = 0 To T - 1
+                            push(buf2, mid)
 
-                    Next
-                End If
-                v = Int(v / 2)
+                        Next
+                    End If
+                    v = Int(v / 2)
+                Next
             Next
 
             ' Five mid-level samples separate each repetition of the byte.
@@ -169,6 +174,12 @@ Friend Class WaveConverter
         Dim v As Single = OutputData
         Dim buf2(len - 1) As Byte
         Dim wav(len + 43) As Byte
+        ' Releases the player from the previous Output before out.wav is recreated.
+        If audio IsNot Nothing Then
+            audio.Dispose()
+        End If
+        ' The samples start at the head of buf2, whatever an earlier build left in i.
+        i = 0
         For j = 0 To 7
             ' Bits go out lowest first. v Mod 2 reads the low bit and Int(v / 2) shifts it away.
             ' With T = 4, a 1 gives 255,255,0,0 and a 0 gives 127,127,127,127.
@@ -277,6 +288,10 @@ Friend Class WaveConverter
     End Sub
 
     Public Sub Output()
+        ' The player of an earlier Output is released first.
+        If audio IsNot Nothing Then
+            audio.Dispose()
+        End If
         audio = New Audio(OutputWavePath)
         audio.Play()
         ' CurrentPosition is in seconds, so this holds the caller until len samples have played:

@@ -103,4 +103,26 @@ Public Class ChartTests
         Assert.InRange(bs.GetPosition(), 2, 254)
         bs.StopSound()
     End Sub
+
+    ''' <summary>
+    ''' WaveConverter's other builders, each run after one that leaves its cursor at the end.
+    ''' </summary>
+    <Fact> Sub EachWaveBuilderFillsItsSamplesFromTheStart()
+        Dim w As New WaveConverter()
+        w.SetOutputData(1)
+        Dim pattern As New List(Of Byte)     'the byte 1, lowest bit first, 32 samples
+        pattern.AddRange({255, 255, 0, 0})
+        pattern.AddRange(Enumerable.Repeat(CByte(127), 28))
+        w.ConvertWaveFile2(New Byte(9) {})
+        w.MakeOutputWave()
+        Assert.Equal(pattern, IO.File.ReadAllBytes(w.GetOutWavePath()).Skip(44).Take(32))
+        w.ConvertWaveFile(New Byte(9) {})
+        Dim samples() As Byte = w.MakeLongOutputWave()
+        Assert.Equal(5200000, samples.Length)
+        ' The last repetition: the byte ten times, then five mid-level samples.
+        Dim last As List(Of Byte) = Enumerable.Repeat(pattern, 10).SelectMany(Function(b) b).ToList()
+        last.AddRange(Enumerable.Repeat(CByte(127), 5))
+        Assert.Equal(pattern, samples.Take(32))
+        Assert.Equal(last, samples.Skip(5200000 - 325))
+    End Sub
 End Class
