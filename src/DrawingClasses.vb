@@ -470,6 +470,7 @@ Public Class DrawingGraph
             Dim x As Single = loc * wi + wi / 2
             g.DrawLine(Pens.Red, x, height, x, 0)
         End If
+        g.Dispose()
         Return bi
     End Function
 End Class

@@ -393,13 +393,14 @@ Public Class DrawingField
     'Optional引数formに書式を確認するためのFormを指定すると、
     'ファイルを開く書式かどうかを判別できます。書式でない場合はNothingを返します。
     Public Function LoadFromBinary(ByVal path As String, Optional ByRef form As Form = Nothing) As SaveData
+        Dim Temp As String = ""
+        Dim fs2 As System.IO.FileStream = Nothing
         Try
-            Dim Temp As String = ""
             If form IsNot Nothing Then
                 Temp = form.Text
                 form.Text += "　読み込み中..."
             End If
-            Dim fs2 As New System.IO.FileStream(path, IO.FileMode.Open)
+            fs2 = New System.IO.FileStream(path, IO.FileMode.Open)
             Dim bf As New BinaryFormatter()
             bf.Binder = New SaveDataBinder()
             ' The binder is set before Deserialize, so the type check covers the whole stream.
@@ -408,6 +409,9 @@ Public Class DrawingField
             If form IsNot Nothing Then form.Text = Temp
             Return obj
         Catch ex As Exception
+            ' The file and the title are given back on this path too.
+            If fs2 IsNot Nothing Then fs2.Close()
+            If form IsNot Nothing Then form.Text = Temp
             MsgBox("FileOpenError:" & vbCrLf & ex.ToString)
             ' SaveData is a structure, so Nothing becomes a default value with DPs and DSs both
             ' Nothing. LoadData checks both arrays and then loads nothing.

@@ -586,6 +586,7 @@ Public Class EditorForm
         ' The rectangle runs through dot centres (+5 pixels), so rsp (2,3) and rep (6,5) draw at
         ' (25,35) with size 40 by 20.
         g.DrawRectangle(pen, New Drawing.Rectangle((rsp.X * 10) + 5, (rsp.Y * 10) + 5, (rep.X - rsp.X) * 10, (rep.Y - rsp.Y) * 10))
+        pen.Dispose()
 
     End Sub
 
@@ -615,6 +616,7 @@ Public Class EditorForm
         ' rectangle.
         g.DrawLine(pen, (rsp.X * 10) + 5, (rsp.Y * 10) + 5, (rep.X * 10) + 5, (rep.Y * 10) + 5)
         g.DrawLine(pen, (rsp.X * 10) + 5, (rep.Y * 10) + 5, (rep.X * 10) + 5, (rsp.Y * 10) + 5)
+        pen.Dispose()
 
     End Sub
 
@@ -997,11 +999,13 @@ Public Class EditorForm
                     Dim c As Color = Color.FromArgb(green, blue, red)
                     Dim b As Brush = New SolidBrush(c)
                     g.FillRectangle(b, n * 10 + 3, m * 10 + 3, 4, 4)
+                    b.Dispose()
 
                 End If
 
             Next
         Next
+        g.Dispose()
         ' Invalidate repaints from DImage, which the drawing above changed in place.
         PictureBox.Invalidate()
     End Sub
