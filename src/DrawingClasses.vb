@@ -16,7 +16,7 @@ Public Class DrawingDot
     ''' </summary>
     Public isKouten As Boolean = False
     Public isUnderSoshi As Boolean = False
-    Private Field As DrawingField
+    Private df As DrawingField
     Public soshinum As UShort
     Public Tanshi As Byte
     Public Dnum As UShort = 0
@@ -29,8 +29,8 @@ Public Class DrawingDot
     Public Sub SetDnum(ByVal newDnum As UShort, ByRef from As DrawingDot)
         If from Is Nothing Then
             If CNDCount = 0 Then
-                Field.Soshis(soshinum).Tanshi(Tanshi) = newDnum
-                Field.LastDot = Me
+                df.Soshis(soshinum).Tanshi(Tanshi) = newDnum
+                df.LastDot = Me
             Else
                 For i As SByte = 0 To CNDCount - 1
                     ConnectingNextDots(i).SetDnum(newDnum, Me)
@@ -48,8 +48,8 @@ Public Class DrawingDot
             ' A dot that is both a terminal and a crossing records the net number only when the
             ' call arrives from its left neighbour (dx = -1).
             If Me.isTanshi And Not (isKouten And dx <> -1) Then
-                Field.Soshis(soshinum).Tanshi(Tanshi) = newDnum
-                Field.LastDot = Me
+                df.Soshis(soshinum).Tanshi(Tanshi) = newDnum
+                df.LastDot = Me
             End If
             ' A crossing passes the number straight through to the opposite side, so the two wires
             ' crossing here keep separate nets.
@@ -66,7 +66,7 @@ Public Class DrawingDot
                             Continue For
                         End If
                         If newDnum = 0 Then
-                            Field.writelog("(" & dx & "," & dy & ")から導線番号0指定。", Me)
+                            df.writelog("(" & dx & "," & dy & ")から導線番号0指定。", Me)
                         Else
                             ' Dnum is set before recursing so that the neighbours see this dot as
                             ' already numbered.
@@ -98,10 +98,10 @@ Public Class DrawingDot
             isKouten = True
             Return True
         Else
-            Dim notConnected As Boolean = False
+            Dim paired As Boolean = False
             For i As Byte = 0 To CNDCount - 1
                 ' Each wire looks for its own opposite partner.
-                notConnected = False
+                paired = False
                 Dim x1 As SByte = ConnectingNextDots(i).X
                 Dim y1 As SByte = ConnectingNextDots(i).Y
                 x1 -= Me.X
@@ -113,11 +113,11 @@ Public Class DrawingDot
                     x2 -= Me.X
                     y2 -= Me.Y
                     If (-x1 = x2 And -y1 = y2) Then
-                        notConnected = True
+                        paired = True
                         Exit For
                     End If
                 Next
-                If Not notConnected Then Return False
+                If Not paired Then Return False
             Next
             isKouten = True
             Return True
@@ -140,7 +140,7 @@ Public Class DrawingDot
 
     End Function
     Public Function ConnectFrom(ByVal x As SByte, ByVal y As SByte) As Boolean
-        Field.LastDot = Me
+        df.LastDot = Me
         If x = 0 And y = 0 Or x > 1 Or y > 1 Or x < -1 Or y < -1 Then Return False
         If CNDCount = 8 Then Return False
         If isConnectedTo(x, y) Then Return False
@@ -181,7 +181,7 @@ Public Class DrawingDot
                     DisconnectTo(-x, -y)
                     If CNDCount < 3 Then Me.isKouten = False
                 End If
-                Field.LastDot = Me
+                df.LastDot = Me
                 Exit Sub
 
             End If
@@ -189,14 +189,14 @@ Public Class DrawingDot
     End Sub
     Public Sub New(ByVal X As Byte, ByVal Y As Byte, ByRef you As DrawingField)
         Me.X = X : Me.Y = Y
-        Field = you
+        df = you
     End Sub
     ''' <summary>
     ''' Off the 128 × 128 grid this returns the dot itself rather than Nothing.
     ''' </summary>
     Public Function GetNextDot(ByVal x As SByte, ByVal y As SByte) As DrawingDot
         If Me.X + x < 128 And Me.X + x > -1 And Me.Y + y < 128 And Me.Y + y > -1 Then
-            Return Field.Dots(Me.X + x, Me.Y + y)
+            Return df.Dots(Me.X + x, Me.Y + y)
         Else
             Return Me
         End If
