@@ -953,10 +953,10 @@ Public Class EditorForm
 
         ' Debug overlay drawn into df.DImage: a red square on every dot under an element and a
         ' filled square coloured from Dnum on every wire dot. For Dnum 7, 7 Mod 5 = 2 gives 150,
-        ' and 7 Mod 3 = 1 gives green 150 and blue 7, passed on as FromArgb(150, 7, 150).
+        ' and 7 Mod 3 = 1 gives red 150 and green 7, so the colour is FromArgb(150, 7, 150).
+        Dim green As Integer
         Dim blue As Integer
         Dim red As Integer
-        Dim green As Integer
 
         Dim g As Drawing.Graphics = Graphics.FromImage(df.DImage)
 
@@ -971,32 +971,30 @@ Public Class EditorForm
                     '導線番号から赤緑青の色を決定
                     Select Case df.Dots(n, m).Dnum Mod 5
                         Case 0
-                            red = 50
+                            blue = 50
                         Case 1
-                            red = 100
+                            blue = 100
                         Case 2
-                            red = 150
+                            blue = 150
                         Case 3
-                            red = 200
+                            blue = 200
                         Case 4
-                            red = 250
+                            blue = 250
                     End Select
                     Select Case df.Dots(n, m).Dnum Mod 3
                         Case 0
-                            green = red
-                            blue = red
-                            red = df.Dots(n, m).Dnum Mod 260
-                        Case 1
-                            green = red
+                            red = blue
+                            green = blue
                             blue = df.Dots(n, m).Dnum Mod 260
-                            red = red
-                        Case 2
+                        Case 1
+                            red = blue
                             green = df.Dots(n, m).Dnum Mod 260
-                            blue = red
-                            red = red
+                        Case 2
+                            red = df.Dots(n, m).Dnum Mod 260
+                            green = blue
                     End Select
 
-                    Dim c As Color = Color.FromArgb(green, blue, red)
+                    Dim c As Color = Color.FromArgb(red, green, blue)
                     Dim b As Brush = New SolidBrush(c)
                     g.FillRectangle(b, n * 10 + 3, m * 10 + 3, 4, 4)
                     b.Dispose()
