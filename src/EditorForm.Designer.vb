@@ -42,11 +42,11 @@ Partial Class EditorForm
         Me.貼り付けPToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.削除ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ツールTToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.オプションOToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.シミュレーションSToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.画面ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.タイムチャートToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripSeparator
-        Me.論理シミュレータToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.接続チェックToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.VScrollBar1 = New System.Windows.Forms.VScrollBar
         Me.HScrollBar1 = New System.Windows.Forms.HScrollBar
@@ -216,17 +216,17 @@ Partial Class EditorForm
         '
         'ツールTToolStripMenuItem
         '
-        Me.ツールTToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.オプションOToolStripMenuItem, Me.ToolStripMenuItem2, Me.論理シミュレータToolStripMenuItem})
+        Me.ツールTToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.シミュレーションSToolStripMenuItem, Me.ToolStripMenuItem2, Me.接続チェックToolStripMenuItem})
         Me.ツールTToolStripMenuItem.Name = "ツールTToolStripMenuItem"
         Me.ツールTToolStripMenuItem.Size = New System.Drawing.Size(61, 20)
         Me.ツールTToolStripMenuItem.Text = "ツール(&T)"
         '
-        'オプションOToolStripMenuItem
+        'シミュレーションSToolStripMenuItem
         '
-        Me.オプションOToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.画面ToolStripMenuItem, Me.タイムチャートToolStripMenuItem})
-        Me.オプションOToolStripMenuItem.Name = "オプションOToolStripMenuItem"
-        Me.オプションOToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
-        Me.オプションOToolStripMenuItem.Text = "シミュレーション(&S)"
+        Me.シミュレーションSToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.画面ToolStripMenuItem, Me.タイムチャートToolStripMenuItem})
+        Me.シミュレーションSToolStripMenuItem.Name = "シミュレーションSToolStripMenuItem"
+        Me.シミュレーションSToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.シミュレーションSToolStripMenuItem.Text = "シミュレーション(&S)"
         '
         '画面ToolStripMenuItem
         '
@@ -245,11 +245,11 @@ Partial Class EditorForm
         Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
         Me.ToolStripMenuItem2.Size = New System.Drawing.Size(151, 6)
         '
-        '論理シミュレータToolStripMenuItem
+        '接続チェックToolStripMenuItem
         '
-        Me.論理シミュレータToolStripMenuItem.Name = "論理シミュレータToolStripMenuItem"
-        Me.論理シミュレータToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
-        Me.論理シミュレータToolStripMenuItem.Text = "接続チェック"
+        Me.接続チェックToolStripMenuItem.Name = "接続チェックToolStripMenuItem"
+        Me.接続チェックToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.接続チェックToolStripMenuItem.Text = "接続チェック"
         '
         'Panel1
         '
@@ -541,7 +541,7 @@ Partial Class EditorForm
     Friend WithEvents toolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents 終了XToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ツールTToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents オプションOToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents シミュレーションSToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents VScrollBar1 As System.Windows.Forms.VScrollBar
     Friend WithEvents HScrollBar1 As System.Windows.Forms.HScrollBar
@@ -562,7 +562,7 @@ Partial Class EditorForm
     Friend WithEvents Button15 As System.Windows.Forms.Button
     Friend WithEvents pSoshiLabel As System.Windows.Forms.PictureBox
     Friend WithEvents Button17 As System.Windows.Forms.Button
-    Friend WithEvents 論理シミュレータToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 接続チェックToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents タイムチャートToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents テキスト変更ボタン As System.Windows.Forms.Button

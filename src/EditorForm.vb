@@ -1009,7 +1009,7 @@ Public Class EditorForm
     End Sub
 
     '現在の状態を再生成
-    Private Sub 接続ToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles 論理シミュレータToolStripMenuItem.Click
+    Private Sub 接続チェックToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles 接続チェックToolStripMenuItem.Click
         ' Rebuilds the connections, then shows the overlay so the result can be checked on the
         ' board.
         df.Setsuzoku()
@@ -1017,7 +1017,7 @@ Public Class EditorForm
     End Sub
 
     'シミュレータを初期化する
-    Private Sub 出力OToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles オプションOToolStripMenuItem.Click
+    Private Sub シミュレーションSToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles シミュレーションSToolStripMenuItem.Click
         'シミュレータを初期化
         ea = New EventAllow
         SimulationField = New Field(ea)

@@ -31,12 +31,12 @@ Public Class EditorTests
         Wire(ef, 10, 30, 20, 30)
         Wire(ef, 20, 30, 20, 5)
         Dim d As DrawingDot(,) = ef.df.Dots
-        ef.論理シミュレータToolStripMenuItem.PerformClick()
+        ef.接続チェックToolStripMenuItem.PerformClick()
         Assert.Equal(d(25, 10).Dnum, d(20, 5).Dnum)      'joined where they meet
         ef.Button7.PerformClick()
         Click(ef, 20, 10)
         Assert.True(d(20, 10).isKouten)
-        ef.論理シミュレータToolStripMenuItem.PerformClick()
+        ef.接続チェックToolStripMenuItem.PerformClick()
         Assert.True(d(25, 10).Dnum > 0 And d(20, 5).Dnum > 0)
         Assert.NotEqual(d(25, 10).Dnum, d(20, 5).Dnum)
         Assert.Equal(d(10, 10).Dnum, d(25, 10).Dnum)
@@ -289,7 +289,7 @@ Public Class EditorTests
                                        said = f.Text
                                        f.DialogResult = DialogResult.OK
                                    End Sub)
-        ef.オプションOToolStripMenuItem.PerformClick()
+        ef.シミュレーションSToolStripMenuItem.PerformClick()
         ef.画面ToolStripMenuItem.PerformClick()
         Assert.Equal("エラー", said)
     End Sub
