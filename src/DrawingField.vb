@@ -738,7 +738,7 @@ Public Class DrawingField
             ' The NOT body covers column X - 1 over Y - 2 to Y + 2, columns X and X + 1 over Y - 1
             ' to Y + 1, and X + 2 to X + 3 on row Y. Input 0 is at X - 2 and output &H10 at X + 4.
             Case SNOT
-                Dim x1 As Byte, y1 As Byte
+                Dim y1 As Byte
                 If p.X > 0 Then
                     If p.Y < 2 Then y1 = 0 Else y1 = p.Y - 2
                     For i2 As Byte = y1 To p.Y + 2
@@ -820,7 +820,7 @@ Public Class DrawingField
                     Return False
                 End If
             Case SNOT
-                Dim x1 As Byte, y1 As Byte
+                Dim y1 As Byte
                 If p.X > 0 Then
                     If p.Y < 2 Then y1 = 0 Else y1 = p.Y - 2
                     For i2 As Byte = y1 To p.Y + 2
@@ -1055,7 +1055,7 @@ Public Class DrawingField
 
                     Case SNOT
                         If .X > 1 Then
-                            .Tanshi(&H0) = Dots(.X - 2, CByte(.Y)).Dnum
+                            .Tanshi(&H0) = Dots(.X - 2, .Y).Dnum
                         End If
                         .Tanshi(&H10) = Dots(.X + 4, .Y).Dnum
                     Case SIN

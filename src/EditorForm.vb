@@ -142,7 +142,6 @@ Public Class EditorForm
     End Sub
 
     Private Sub PictureBox_MouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox.MouseClick
-        Dim nullp As Point          '開始座標一時保管用
         ' Two-click state machine. DSTR stores the start dot and goes to DEND, whose click lays
         ' the wire and returns to DSTR. COPY1 or CUT1 go to COPY2 or CUT2 and then PAST. DEL1 goes
         ' to DEL2 and then DSTR. PAST stays in PAST, so each further click pastes again.
@@ -161,7 +160,7 @@ Public Class EditorForm
                     Mode = DEL2
                 End If
             Case DEND   '導線配置後の押し状態のボタンであった場合
-                df.MarkStartPoint(nullp, False)               '開始マークを外す
+                df.MarkStartPoint(Nothing, False)               '開始マークを外す
 
                 Dim s As Point = GetDrawingPoint(e.Location)  '終了座標を取得
                 df.LastDot = df.Dots(StartPoint.X, StartPoint.Y)
@@ -202,7 +201,7 @@ Public Class EditorForm
                 Mode = DSTR
 
             Case COPY2, CUT2
-                df.MarkStartPoint(nullp, False)               '開始マークを外す
+                df.MarkStartPoint(Nothing, False)               '開始マークを外す
 
                 Dim s As Point = GetDrawingPoint(e.Location)  '終了座標を取得
 
@@ -520,7 +519,6 @@ Public Class EditorForm
     End Sub
 
     Public Function GetDrawingPoint(ByVal ClickPoint As Point) As Point
-        Dim copyRP As Point
         ' Pixel to dot conversion: x 37 gives 3.7 - 0.5 = 3.2, stored as 3. Assigning a Double to
         ' Integer rounds half to even, so exact halves fall either way: x 20 gives 1.5, which
         ' becomes 2, and x 30 gives 2.5, which also becomes 2.
@@ -532,13 +530,7 @@ Public Class EditorForm
         If X > 127 Then X = 127 Else If X < 0 Then X = 0
         If Y > 127 Then Y = 127 Else If Y < 0 Then Y = 0
 
-        If 127 >= X And X >= 0 And 127 >= Y And Y >= 0 Then
-            Dim rp As New Point(X, Y)
-            copyRP = rp
-        Else
-
-        End If
-        Return copyRP
+        Return New Point(X, Y)
     End Function
 
 
@@ -1088,7 +1080,6 @@ Public Class EditorForm
     Private Sub テキスト変更ボタン_Click(sender As System.Object, e As System.EventArgs) Handles テキスト変更ボタン.Click
         Mode = STXT
         pSoshiLabel.Image = Nothing
-        Dim cg As Graphics = pSoshiLabel.CreateGraphics()
 
         bModeButton.BackColor = ButtonColor
         bModeButton = sender

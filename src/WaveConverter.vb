@@ -136,7 +136,6 @@ Friend Class WaveConverter
         push(wav, SampleR2(1))
         push(wav, SampleR2(2))
         push(wav, SampleR2(3))
-        SampleR2 = ToBytes(SampleR * 2)
         push(wav, 1)
         push(wav, 0)
         push(wav, 8)
@@ -253,7 +252,6 @@ Friend Class WaveConverter
         push(wav, SampleR2(1))
         push(wav, SampleR2(2))
         push(wav, SampleR2(3))
-        SampleR2 = ToBytes(SampleR * 2)
         ' Block align is 1 and bits per sample is 8.
         push(wav, 1)
         push(wav, 0)
@@ -323,18 +321,17 @@ Friend Class WaveConverter
     ''' </summary>
     Public Function ToBytes(ByVal value As Integer) As Byte()
         Dim res(3) As Byte
-        Dim v As Integer = value
-        res(3) = v >> 24
-        res(2) = (v And &HFF0000) >> 16
-        res(1) = (v And &HFF00) >> 8
-        res(0) = v And &HFF
+        res(3) = value >> 24
+        res(2) = (value And &HFF0000) >> 16
+        res(1) = (value And &HFF00) >> 8
+        res(0) = value And &HFF
         Return res
     End Function
 
     Public Sub OutputBuf(ByRef buf() As Byte)
         ' SND_MEMORY makes buf a whole WAV image in memory, header included. Without SND_ASYNC the
         ' call returns only when playback ends.
-        PlaySound(buf, 0, CInt(Flags.SND_MEMORY))
+        PlaySound(buf, 0, Flags.SND_MEMORY)
     End Sub
 
     ''' <summary>
@@ -388,7 +385,6 @@ Friend Class WaveConverter
         push(buf2, SampleR2(1))
         push(buf2, SampleR2(2))
         push(buf2, SampleR2(3))
-        SampleR2 = ToBytes(SampleR * 2)
         push(buf2, 1)
         push(buf2, 0)
         push(buf2, 8)
@@ -461,7 +457,6 @@ Friend Class WaveConverter
         push(buf2, SampleR2(1))
         push(buf2, SampleR2(2))
         push(buf2, SampleR2(3))
-        SampleR2 = ToBytes(SampleR * 2)
         push(buf2, 1)
         push(buf2, 0)
         push(buf2, 8)
