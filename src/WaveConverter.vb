@@ -144,15 +144,14 @@ Friend Class WaveConverter
         push(wav, 97)
         push(wav, 116)
         push(wav, 97)
-        ' Must equal outlen2 so the header matches the buffer.
-        Dim datalen() As Byte = ToBytes((len + 5) * SampleR * 2)
+        Dim datalen() As Byte = ToBytes(outlen2)
 
         push(wav, datalen(0))
         push(wav, datalen(1))
         push(wav, datalen(2))
         push(wav, datalen(3))
 
-        For i2 As Integer = 0 To (len + 5) * SampleR * 2 - 1
+        For i2 As Integer = 0 To outlen2 - 1
             push(wav, buf2(i2))
         Next
 
@@ -493,24 +492,22 @@ Friend Class WaveConverter
 
         For Each b As Byte In data
             Dim v As Single = b
-            ' This local len hides the field len (320) inside the loop.
-            Dim len As Byte = 4 'タブ数
             For j As Byte = 0 To 7
                 If v Mod 2 > 0.5 Then
-                    For k As Integer = 0 To (len / 2 - 1)
+                    For k As Integer = 0 To (T / 2 - 1)
                         push(res, max)
                     Next
-                    For k As Integer = len / 2 To len - 1
+                    For k As Integer = T / 2 To T - 1
                         push(res, min)
                     Next
                 Else
-                    For k As Integer = 0 To len - 1
+                    For k As Integer = 0 To T - 1
                         push(res, mid)
                     Next
                 End If
                 v = Int(v / 2)
             Next
-            For j As Byte = 0 To len * 4 - 1
+            For j As Byte = 0 To T * 4 - 1
                 push(res, mid)
             Next
         Next
