@@ -5,7 +5,7 @@ Public Class BitSelect
     Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrReturnString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
 
     Public d() As DrawingGraph   'タイムチャートから渡される配列のデータ
-    Public tc As TimeChart2     'デバッガーへの参照
+    Public tc As TimeChart2     'タイムチャートへの参照
     Private w As WaveConverter  'サウンドに変換したデータ
     Private splayer As System.Media.SoundPlayer 'サウンドプレイヤー
     Private waveTimeLength As UInt32    'サウンドプレイヤーの再生時間
@@ -120,7 +120,7 @@ Public Class BitSelect
             '以下サウンドの再生
             mciSendString("open """ & s & """ alias MySound", "", 0, 0) '再生ソフトを開く
             mciSendString("play MySound", "", 0, 0)     '再生
-            tc.LocateDrawer.Start()                     '再生に合わせて白線を動かす
+            tc.LocateDrawer.Start()                     '再生に合わせて赤線を動かす
             tc.Button1.Enabled = True
             tc.Button2.Enabled = True
             tc.Button3.Enabled = True
